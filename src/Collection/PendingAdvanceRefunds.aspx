@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="PendingAdvanceRefunds.aspx.vb"  Inherits="PendingAdvanceRefunds" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="PendingAdvanceRefunds.aspx.vb"  Inherits="PendingAdvanceRefunds" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.1//EN" "http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd">
 
@@ -64,7 +64,7 @@
     </div>
     <div id="divMessage" class="divLoadStatus" style="display: none">
     </div>
-    <asp:UpdatePanel ID="UpdatePanel1" runat="server" style="height: 100%; width: 100%;">
+    <asp:UpdatePanel ID="UpdatePanel1" runat="server">
         <ContentTemplate>
            <div class="TitleDisplay">
                  Pending Advance Refund</div>
@@ -167,6 +167,10 @@
                                             <ItemTemplate>
                                                                
                                                                 <label id="lblStatus" runat="server"><%#Convert.ToString(IIf(Container.DataItem("RFC_APPROVED") = "Y", "Approved", "Pending"),Globalization.CultureInfo.CurrentCulture)%></label>
+                                                                <asp:DropDownList ID="cmbApproval" runat="server">
+                                                                    <asp:ListItem>N</asp:ListItem>
+                                                                    <asp:ListItem>Y</asp:ListItem>
+                                                                </asp:DropDownList>
                                                                 <asp:HiddenField ID="hfApprovalStatus" Value='<%#Convert.ToString(Eval("RFC_APPROVED"),Globalization.CultureInfo.CurrentCulture)%>'
                                                     runat="server" />
                                                                 <asp:HiddenField ID="hirrcslno" Value='<%#Convert.ToString(Eval("RRC_SLNO"),Globalization.CultureInfo.CurrentCulture)%>'
