@@ -9,7 +9,7 @@ Namespace Cylaza.Mediware.CAS.Core
         Public Sub CheckSession()
             Dim context As HttpContext = HttpContext.Current
             If context.Session("UserCode") Is Nothing Then
-                ' Redirects without a thread abort, which the page would log and Mono would not end it with: the page renders nothing.
+                ' No thread abort (Response.End): the page would log it, and Mono renders the page after it. The page renders nothing.
                 context.Response.Redirect(ConfigurationManager.AppSettings("SignInUrl") & "?ReturnUrl=" & HttpUtility.UrlEncode(context.Request.RawUrl), False)
                 DirectCast(context.CurrentHandler, Page).Visible = False
                 context.ApplicationInstance.CompleteRequest()
