@@ -15,11 +15,13 @@ Public Class BrowserTests
             driver.FindElement(By.Name("HoCode")).SendKeys(Hospital)
             driver.FindElement(By.Name("UserCode")).SendKeys(user)
             driver.FindElement(By.Name("UserCode")).Submit()
-            wait.Until(Function(d) d.FindElements(By.XPath("//table[@id='grRefundRequisition']//td[text()='" & patient & "']")).Count = 1)
+            Dim searched = Function(d As IWebDriver) d.FindElements(By.XPath("//table[@id='grRefundRequisition']//td[text()='" & patient & "']")).Count = 1
+            wait.Until(searched)
 
             driver.FindElement(By.Id("txtFrom")).Click()
             driver.FindElement(By.CssSelector("#ui-datepicker-div a[data-date='1']")).Click()
-            Assert.Equal(New Date(Date.Today.Year, Date.Today.Month, 1).ToString("dd/MM/yyyy"), driver.FindElement(By.Id("txtFrom")).GetDomProperty("value"))
+            Dim shown = Date.Today.AddDays(-2)
+            Assert.Equal(New Date(shown.Year, shown.Month, 1).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture), driver.FindElement(By.Id("txtFrom")).GetDomProperty("value"))
 
             driver.ExecuteScript("$('#txtFrom').val(arguments[0]); $('#txtTo').val(arguments[1]);", Site.Today, Site.TwoDaysAgo)
             driver.FindElement(By.Id("btnPatientSearch")).Click()
@@ -27,7 +29,7 @@ Public Class BrowserTests
 
             driver.ExecuteScript("window.open(arguments[0])", driver.Url)
             driver.SwitchTo().Window(driver.WindowHandles.Last())
-            wait.Until(Function(d) d.FindElements(By.Id("btnDialogClose")).Count = 1)
+            wait.Until(searched)
             driver.FindElement(By.Id("btnDialogClose")).Click()
             wait.Until(Function(d) driver.WindowHandles.Count = 1)
         End Using

@@ -127,7 +127,7 @@ Public Class PageTests
         Dim user = NewUser(), patient = NewPatient("Leela Das")
         AddRequest(patient, user, Yesterday)
         Dim page = Site.SignedIn(user, "")
-        page.Search(patient, "Leela", Date.Today.AddDays(-9).ToString("dd/MM/yyyy"), Site.Today)
+        page.Search(patient, "Leela", Date.Today.AddDays(-9).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture), Site.Today)
         Assert.Single(page.Rows())
         page.PostBack("btnCancel")
         Assert.Equal("", page.Value("txtPatientID"))
