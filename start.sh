@@ -21,7 +21,7 @@ if [ -z "$($psql -tAc "SELECT 1 FROM pg_database WHERE datname = 'cas'")" ]; the
 fi
 
 cp stubs/SignIn.aspx src/SignIn.aspx
-PATH=$root/stubs:$PATH MONO_IOMAP=all setsid fastcgi-mono-server4 /applications=/:$root/src /socket=tcp:127.0.0.1:9086 \
+PATH=$root/stubs:$PATH setsid fastcgi-mono-server4 /applications=/:$root/src /socket=tcp:127.0.0.1:9086 \
     >$run/fastcgi.log 2>&1 </dev/null &
 echo $! >$run/fastcgi.pid
 
