@@ -77,7 +77,7 @@ Partial Public Class PendingAdvanceRefunds
             If txtPatientID.Value.Trim.Length > 0 Then
                 Dim objPatientBll As New PatientBLL
                 txtPatientID.Value = objPatientBll.PatientNumberConvert(txtPatientID.Value.Trim)
-                RunScript("$('#txtPatientID').val('" + txtPatientID.Value + "')", False)
+                RunScript("$('#txtPatientID').val('" + HttpUtility.JavaScriptStringEncode(txtPatientID.Value) + "')", False)
 
                 strSearchFile = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
             End If
@@ -165,6 +165,9 @@ Partial Public Class PendingAdvanceRefunds
 
         Catch ex As Exception
             objGenFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            grRefundRequisition.DataSource = Nothing
+            grRefundRequisition.DataBind()
+            objGenFun.RunScript(Me, "ShowError('Error','The refund requests could not be loaded');", False)
         End Try
 
     End Sub
@@ -224,7 +227,7 @@ Partial Public Class PendingAdvanceRefunds
             If txtPatientID.Value.Trim.Length > 0 Then
                 Dim objPatientBll As New PatientBLL
                 txtPatientID.Value = objPatientBll.PatientNumberConvert(txtPatientID.Value.Trim)
-                RunScript("$('#txtPatientID').val('" + txtPatientID.Value + "')", False)
+                RunScript("$('#txtPatientID').val('" + HttpUtility.JavaScriptStringEncode(txtPatientID.Value) + "')", False)
 
                 strSearchFile = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
             End If
@@ -244,7 +247,7 @@ Partial Public Class PendingAdvanceRefunds
 
             End If
 
-            strSearchFile = strSearchFile & " upper(REFUNDREQMAST.US_CODE) LIKE '%" & Session("UserCode").ToUpper().Replace("'", "''") & "%'  "
+            strSearchFile = strSearchFile & " upper(REFUNDREQMAST.US_CODE) = '" & Session("UserCode").ToUpper().Replace("'", "''") & "'  "
             strSearchFile = strSearchFile.Trim()
             If Right(strSearchFile.ToUpper, 4) = " AND" Then
                 strSearchFile = strSearchFile.Substring(0, strSearchFile.Length - 4)
@@ -306,6 +309,9 @@ Partial Public Class PendingAdvanceRefunds
 
         Catch ex As Exception
             objGenFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            grRefundRequisition.DataSource = Nothing
+            grRefundRequisition.DataBind()
+            objGenFun.RunScript(Me, "ShowError('Error','The refund requests could not be loaded');", False)
         End Try
 
     End Sub

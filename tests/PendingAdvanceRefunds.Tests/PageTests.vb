@@ -71,6 +71,10 @@ Public Class PageTests
         page = Site.SignedIn(user, "?Module=IP")
         page.Search(patient)
         Assert.Contains(">Inpatient<", Assert.Single(page.Rows()))
+
+        ' A typed quote goes back into the box as text of the script.
+        page.Search("TH'1")
+        Assert.Contains("$('#txtPatientID').val('TH\u00271')", page.Html)
     End Sub
 
     <Fact>
@@ -80,6 +84,8 @@ Public Class PageTests
         AddRequest(patient, user, Yesterday.AddHours(1), approved:="Y", remarks:="Approved")
         AddRequest(patient, user, Yesterday.AddHours(2), cancelled:="Y", remarks:="Cancelled")
         AddRequest(patient, NewUser(), Yesterday, remarks:="Another user's")
+        Execute("INSERT INTO USERMAST VALUES (@p0, @p0)", user & "9")
+        AddRequest(patient, user & "9", Yesterday, remarks:="A longer code's")
         AddRequest(patient, user, Yesterday, hospitalCode:="TX", remarks:="Another hospital's")
 
         Dim page = Site.SignedIn(user, "?Cancel=S")
@@ -93,6 +99,9 @@ Public Class PageTests
         Assert.Contains("disabled=""disabled""", boxes(1))
         Assert.Contains("checked=""checked""", boxes(2))
         Assert.Contains("disabled=""disabled""", boxes(2))
+
+        page.Search("TH'1")
+        Assert.Contains("$('#txtPatientID').val('TH\u00271')", page.Html)
     End Sub
 
     <Fact>
