@@ -22,7 +22,7 @@ Partial Public Class PendingAdvanceRefunds
 
     Dim _GenFun As New GenFunction
     Dim mhcode As String = ""
-    Dim RhtsToCaNCEL As String
+    Dim RhtsToCancel As String
     Dim _menuBll As New MenuBLL
 
 
@@ -66,7 +66,7 @@ Partial Public Class PendingAdvanceRefunds
         Dim RefundBll As New RefundRequestBLL
         Dim HospitalSettings As New HospitalSettingsDto
 
-        Dim strSearchFile As String = ""
+        Dim strSearchFilter As String = ""
 
         Dim dtResultsDepWise As New DataTable
         Dim objGenFun As New GenFunction
@@ -79,22 +79,22 @@ Partial Public Class PendingAdvanceRefunds
                 txtPatientID.Value = objPatientBll.PatientNumberConvert(txtPatientID.Value.Trim)
                 RunScript("$('#txtPatientID').val('" + HttpUtility.JavaScriptStringEncode(txtPatientID.Value) + "')", False)
 
-                strSearchFile = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
+                strSearchFilter = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
             End If
 
             If txtPatientName.Value.Trim.Length > 0 Then
-                strSearchFile = strSearchFile & " upper(PATIENT.PTC_PTNAME) LIKE '%" & txtPatientName.Value.Trim.ToUpper.Replace("'", "") & "%' AND "
+                strSearchFilter = strSearchFilter & " upper(PATIENT.PTC_PTNAME) LIKE '%" & txtPatientName.Value.Trim.ToUpper.Replace("'", "") & "%' AND "
             End If
 
             If Request("Module") <> "" Then
                 If Request("Module") = "OP" Then
-                    strSearchFile = strSearchFile & " OPC_OP='Y' AND "
+                    strSearchFilter = strSearchFilter & " OPC_OP='Y' AND "
                 ElseIf Request("Module") = "IP" Then
-                    strSearchFile = strSearchFile & " OPC_IP='Y' AND "
+                    strSearchFilter = strSearchFilter & " OPC_IP='Y' AND "
                 ElseIf Request("Module") = "BL" Then
-                    strSearchFile = strSearchFile & " OPC_BILL='Y' AND  "
+                    strSearchFilter = strSearchFilter & " OPC_BILL='Y' AND  "
                 ElseIf Request("Module") = "PB" Then
-                    strSearchFile = strSearchFile & " OPC_PHARM='Y' AND "
+                    strSearchFilter = strSearchFilter & " OPC_PHARM='Y' AND "
                 End If
             End If
 
@@ -106,20 +106,20 @@ Partial Public Class PendingAdvanceRefunds
                 objGenFun.ConvertToDate(txtTo.Value, objToDate, "dd/MM/yyyy")
 
 
-                strSearchFile = strSearchFile & " RFD_DATE between TO_DATE('" & objFromDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 'dd/MM/yyyy') AND TO_DATE('" & objToDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " 23:59:59', 'dd/MM/yyyy hh24:mi:ss') "
+                strSearchFilter = strSearchFilter & " RFD_DATE between TO_DATE('" & objFromDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 'dd/MM/yyyy') AND TO_DATE('" & objToDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " 23:59:59', 'dd/MM/yyyy hh24:mi:ss') "
 
             End If
-            strSearchFile = strSearchFile.Trim()
+            strSearchFilter = strSearchFilter.Trim()
 
-            If Right(strSearchFile.ToUpper, 4) = " AND" Then
-                strSearchFile = strSearchFile.Substring(0, strSearchFile.Length - 4)
-            ElseIf Right(strSearchFile.ToUpper, 3) = " OR" Then
-                strSearchFile = strSearchFile.Substring(0, strSearchFile.Length - 3)
+            If Right(strSearchFilter.ToUpper, 4) = " AND" Then
+                strSearchFilter = strSearchFilter.Substring(0, strSearchFilter.Length - 4)
+            ElseIf Right(strSearchFilter.ToUpper, 3) = " OR" Then
+                strSearchFilter = strSearchFilter.Substring(0, strSearchFilter.Length - 3)
             End If
 
             Dim strBillType As String = ""
             If hidCallFrom.Value = "PB" Then strBillType = hidBillType.Value Else strBillType = ""
-            dtResultsDepWise = RefundBll.GetPendingAdvanceRefund(strSearchFile)
+            dtResultsDepWise = RefundBll.GetPendingAdvanceRefund(strSearchFilter)
             If IsNothing(dtResultsDepWise) Then
                 grRefundRequisition.DataSource = Nothing
                 grRefundRequisition.DataBind()
@@ -216,7 +216,7 @@ Partial Public Class PendingAdvanceRefunds
         Dim RefundBll As New RefundRequestBLL
         Dim HospitalSettings As New HospitalSettingsDto
 
-        Dim strSearchFile As String = ""
+        Dim strSearchFilter As String = ""
 
         Dim dtResultsDepWise As New DataTable
         Dim objGenFun As New GenFunction
@@ -229,11 +229,11 @@ Partial Public Class PendingAdvanceRefunds
                 txtPatientID.Value = objPatientBll.PatientNumberConvert(txtPatientID.Value.Trim)
                 RunScript("$('#txtPatientID').val('" + HttpUtility.JavaScriptStringEncode(txtPatientID.Value) + "')", False)
 
-                strSearchFile = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
+                strSearchFilter = "REFUNDREQMAST.PT_NO= '" & txtPatientID.Value.Trim.Replace("'", "''") & "'  AND "
             End If
 
             If txtPatientName.Value.Trim.Length > 0 Then
-                strSearchFile = strSearchFile & " upper(PATIENT.PTC_PTNAME) LIKE '%" & txtPatientName.Value.Trim.ToUpper.Replace("'", "") & "%' AND "
+                strSearchFilter = strSearchFilter & " upper(PATIENT.PTC_PTNAME) LIKE '%" & txtPatientName.Value.Trim.ToUpper.Replace("'", "") & "%' AND "
             End If
 
 
@@ -243,20 +243,20 @@ Partial Public Class PendingAdvanceRefunds
             If txtFrom.Value <> "" And txtTo.Value <> "" Then
                 objGenFun.ConvertToDate(txtFrom.Value, objFromDate, "dd/MM/yyyy")
                 objGenFun.ConvertToDate(txtTo.Value, objToDate, "dd/MM/yyyy")
-                strSearchFile = strSearchFile & " RFD_DATE between TO_DATE('" & objFromDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 'dd/MM/yyyy') AND TO_DATE('" & objToDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " 23:59:59', 'dd/MM/yyyy hh24:mi:ss') AND "
+                strSearchFilter = strSearchFilter & " RFD_DATE between TO_DATE('" & objFromDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 'dd/MM/yyyy') AND TO_DATE('" & objToDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " 23:59:59', 'dd/MM/yyyy hh24:mi:ss') AND "
 
             End If
 
-            strSearchFile = strSearchFile & " upper(REFUNDREQMAST.US_CODE) = '" & Session("UserCode").ToUpper().Replace("'", "''") & "'  "
-            strSearchFile = strSearchFile.Trim()
-            If Right(strSearchFile.ToUpper, 4) = " AND" Then
-                strSearchFile = strSearchFile.Substring(0, strSearchFile.Length - 4)
-            ElseIf Right(strSearchFile.ToUpper, 3) = " OR" Then
-                strSearchFile = strSearchFile.Substring(0, strSearchFile.Length - 3)
+            strSearchFilter = strSearchFilter & " upper(REFUNDREQMAST.US_CODE) = '" & Session("UserCode").ToUpper().Replace("'", "''") & "'  "
+            strSearchFilter = strSearchFilter.Trim()
+            If Right(strSearchFilter.ToUpper, 4) = " AND" Then
+                strSearchFilter = strSearchFilter.Substring(0, strSearchFilter.Length - 4)
+            ElseIf Right(strSearchFilter.ToUpper, 3) = " OR" Then
+                strSearchFilter = strSearchFilter.Substring(0, strSearchFilter.Length - 3)
             End If
             Dim strBillType As String = ""
             If hidCallFrom.Value = "PB" Then strBillType = hidBillType.Value Else strBillType = ""
-            dtResultsDepWise = RefundBll.GetProcedureForRefundRequestApproval(strSearchFile, Session("HoCode"), strBillType, "Y", "ALL")
+            dtResultsDepWise = RefundBll.GetProcedureForRefundRequestApproval(strSearchFilter, Session("HoCode"), strBillType, "Y", "ALL")
 
             If IsNothing(dtResultsDepWise) Then
                 grRefundRequisition.DataSource = Nothing
