@@ -31,9 +31,6 @@ Partial Public Class PendingAdvanceRefunds
             '--To Get Session Values
             _GenFun.CheckSession()
             If Not (Page.IsPostBack) Then
-                Dim dtRefund As New DataTable
-                Dim RefundRequest As New RefundRequestBLL
-                Dim MenuBll As New MenuBLL
                 '-- To set From date
                 txtFrom.Value = DateTime.Today.AddDays(-2).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                 txtTo.Value = DateTime.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
@@ -61,7 +58,6 @@ Partial Public Class PendingAdvanceRefunds
 #Region "Management"
 
     Private Sub GetRefundApprovalProcedures()
-        Dim PatientBLL As New PatientBLL
         Dim SettingsBLL As New SettingsBLL
         Dim RefundBll As New RefundRequestBLL
         Dim HospitalSettings As New HospitalSettingsDto
@@ -136,7 +132,6 @@ Partial Public Class PendingAdvanceRefunds
                 End If
             End If
 
-            Dim column As New DataColumn
             If dtResultsDepWise.Rows.Count = 0 Then
                 grRefundRequisition.DataSource = Nothing
                 grRefundRequisition.DataBind()
@@ -211,7 +206,6 @@ Partial Public Class PendingAdvanceRefunds
 
 
     Private Sub GetRefundToBeCancelProcedures()
-        Dim PatientBLL As New PatientBLL
         Dim SettingsBLL As New SettingsBLL
         Dim RefundBll As New RefundRequestBLL
         Dim HospitalSettings As New HospitalSettingsDto
@@ -273,7 +267,6 @@ Partial Public Class PendingAdvanceRefunds
                     Exit Sub
                 End If
             End If
-            Dim column As New DataColumn
             If dtResultsDepWise.Rows.Count = 0 Then
                 grRefundRequisition.DataSource = Nothing
                 grRefundRequisition.DataBind()
